@@ -105,13 +105,13 @@ Namespace CyvoRio
 				Dim bytes As Byte() = New Byte(addressInfo.Length + number.Length) {}
 				Array.Copy(addressInfo, 0, bytes, 0, addressInfo.Length)
 				Array.Copy(number, 0, bytes, addressInfo.Length, number.Length)
-				psmsaDestinationAddress = Marshal.AllocHLocal(bytes.Length)
+				psmsaDestinationAddress = Marshal.AllocHGlobal(bytes.Length)
 				Marshal.Copy(bytes, 0, psmsaDestinationAddress, bytes.Length)
 				' The text is sent as UTF-16, and dwDataSize is a byte count, so a 5-character
 				' message is 10 bytes.
 				Dim msg As Byte() = System.Text.Encoding.Unicode.GetBytes(sMessage)
 
-				psMessage = Marshal.AllocHLocal(msg.Length)
+				psMessage = Marshal.AllocHGlobal(msg.Length)
 				Marshal.Copy(msg, 0, psMessage, msg.Length)
 
 				ret = SmsSendMessage(smshHandle, 0, psmsaDestinationAddress, 0, psMessage, _

@@ -76,7 +76,7 @@ Public Class Sim
 		Dim phone As PhoneAddress
 		Dim PhoneNumberByteArr As Byte() = New Byte(512) {}
 		Dim PhoneNumber As Byte() = PhoneNumberByteArr
-		Dim PhonePointer As System.IntPtr = Marshal.AllocHLocal(PhoneNumber.Length)
+		Dim PhonePointer As System.IntPtr = Marshal.AllocHGlobal(PhoneNumber.Length)
 		Dim returnVal As System.IntPtr = IntPtr.Zero
 		Try
 			returnVal = SmsGetPhoneNumber(PhonePointer)
@@ -105,7 +105,7 @@ Public Class Sim
 			Throw New Exception("Could not initialize SMS.")
 		End If
 		Dim sProvider As SimRecord
-		sProvider.cbSize = Marshal.AllocHLocal(Marshal.SizeOf(x2))
+		sProvider.cbSize = Marshal.AllocHGlobal(Marshal.SizeOf(x2))
 
 		' cbSize is set to the structure size so that SimGetRecordInfo accepts the structure.
 		sProvider.cbSize = CType(Marshal.SizeOf(sProvider), IntPtr)

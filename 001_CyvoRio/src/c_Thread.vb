@@ -42,7 +42,7 @@ Public Class c_Thread
 
 		Dim i As Integer
 
-		For i = 0 To myDataSet.Tables("Schedule").Rows.Count - 1
+		For i = myDataSet.Tables("Schedule").Rows.Count - 1 To 0 Step -1
 			If CDate(myDataSet.Tables("Schedule").Rows(i).Item("Date")) <= Now Then
 
 				Dim myID As String, myMessage As String, myMobile As String, myRecurr As String

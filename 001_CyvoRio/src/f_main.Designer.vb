@@ -123,7 +123,7 @@ Partial Class f_main
         Me.dtp_schedule.Font = New System.Drawing.Font("Arial", 6.75!, System.Drawing.FontStyle.Bold)
         Me.dtp_schedule.Format = OpenNETCF.Windows.Forms.DateTimePickerFormat.[Custom]
         Me.dtp_schedule.Location = New System.Drawing.Point(64, 92)
-        Me.dtp_schedule.MaxDate = New Date(2005, 12, 31, 0, 0, 0, 0)
+        Me.dtp_schedule.MaxDate = New Date(9998, 12, 31, 0, 0, 0, 0)
         Me.dtp_schedule.MinDate = New Date(2004, 1, 1, 0, 0, 0, 0)
         Me.dtp_schedule.ShowCheckBox = False
         Me.dtp_schedule.ShowUpDown = False
