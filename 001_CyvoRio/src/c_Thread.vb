@@ -25,14 +25,14 @@ Public Class c_Thread
 	End Sub
 
 	''' <summary>
-	''' Wakes every 100 ms but calls checkDS only when the clock second changes, and stops once
-	''' thread_kill is set.
+	''' Wakes every 100 ms but calls checkDS, on the window's thread that owns the grid's data, only
+	''' when the clock second changes, and stops once thread_kill is set.
 	''' </summary>
 	Private Sub threadFunction()
 		Do
-			If prevSecond <> Now.Second Then
+			If prevSecond <> Now.Second And startForm.IsHandleCreated Then
 				prevSecond = Now.Second
-				checkDS()
+				startForm.Invoke(New MethodInvoker(AddressOf checkDS))
 			End If
 			Threading.Thread.Sleep(100)
 		Loop Until thread_kill = True

@@ -110,7 +110,7 @@ Public Class f_main
     ''' after setting thread_kill and disposing the tray icon.
     ''' </summary>
     Private Sub f_main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        e.Cancel = True
+        e.Cancel = Not thread_kill
         Me.Visible = False
     End Sub
 
