@@ -39,8 +39,7 @@ Public Class Phone
 		' cbSize must hold the structure size before the call, since PhoneMakeCall reads it to
 		' know the layout it was given.
 		pmc.cbSize = Marshal.SizeOf(pmc)
-		pNumber = Marshal.AllocHGlobal(bytes.Length)
-		Marshal.Copy(bytes, 0, pNumber, bytes.Length)
+		pNumber = Marshal.StringToHGlobalUni(PhoneNumber)
 		pmc.pszDestAddress = pNumber
 		' The prompt flag makes the platform ask for confirmation before dialing; otherwise the
 		' default flag is sent.

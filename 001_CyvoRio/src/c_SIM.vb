@@ -89,7 +89,7 @@ Public Class Sim
 		phone.AddressType = CType(Marshal.ReadInt32(PhonePointer), SMS_ADDRESS_TYPE)
 		' The number text starts right after the four-byte address type, so the pointer moves past
 		' it before reading the string.
-		PhonePointer = CType(Marshal.SizeOf(phone.AddressType) + PhonePointer.ToInt32, System.IntPtr)
+		PhonePointer = CType(Marshal.SizeOf(GetType(Int32)) + PhonePointer.ToInt64, System.IntPtr)
 		phone.Address = Marshal.PtrToStringUni(PhonePointer)
 		Return phone
 	End Function

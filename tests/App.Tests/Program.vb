@@ -16,6 +16,11 @@ Public Module Program
     Public ReadOnly UiThread As New Thread(AddressOf Start)
     Private ReadOnly ready As New ManualResetEvent(False)
 
+    Sub New()
+        Directory.CreateDirectory(Folder)
+        Environment.SetEnvironmentVariable("DEVICE_LOG", DeviceLog)
+    End Sub
+
     Private Sub Start()
         MyXSDPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cyvorio.xsd")
         MyXMLPath = Path.Combine(Folder, "cyvorio.xml")
@@ -26,8 +31,6 @@ Public Module Program
     Public Sub Ui(ByVal action As Action)
         SyncLock ready
             If Not UiThread.IsAlive AndAlso Not ready.WaitOne(0) Then
-                Directory.CreateDirectory(Folder)
-                Environment.SetEnvironmentVariable("DEVICE_LOG", DeviceLog)
                 UiThread.IsBackground = True
                 UiThread.Start()
                 ready.WaitOne()
