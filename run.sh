@@ -4,6 +4,24 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+
+# Copies a build into the phone's folder; a cyvorio.xml there already keeps its schedules.
+install() {
+  mkdir -p "$2"
+  for f in "$1"/*; do
+    [ "${f##*/}" = cyvorio.xml ] && [ -e "$2/cyvorio.xml" ] || cp -r "$f" "$2/"
+  done
+}
+
+# The C# program with its library and the console, in \Program Files\CyvoRio\.
+install_cyvorio() {
+  dotnet build 002_CyvoRioConsole/src/CyvoRio.Console.csproj
+  dotnet build 001_CyvoRio/CyvoRio.csproj
+  install 002_CyvoRioConsole/src/bin/Debug/net48 "/Program Files/CyvoRio"
+  install 001_CyvoRio/bin/Debug/net48 "/Program Files/CyvoRio"
+  mkdir -p "/Windows/Start Menu/Programs"
+}
+
 case "${1:-}" in
   test)
     for project in tests/*/*.??proj; do
@@ -11,9 +29,15 @@ case "${1:-}" in
     done ;;
   app)
     dotnet build 001_CyvoRio/src/App.vbproj
-    mkdir -p "/Program Files/App"
-    cp -r 001_CyvoRio/src/bin/Debug/net48/. "/Program Files/App/"
+    install 001_CyvoRio/src/bin/Debug/net48 "/Program Files/App"
     cd "/Program Files/App" && exec mono App.exe ;;
+  cyvorio)
+    install_cyvorio
+    cd "/Program Files/CyvoRio" && exec mono CyvoRio.exe ;;
+  console)
+    shift
+    install_cyvorio >/dev/null
+    cd "/Program Files/CyvoRio" && exec mono CyvoRio.Console.exe "$@" ;;
   *)
-    echo "usage: $0 test|app" >&2; exit 2 ;;
+    echo "usage: $0 test|app|cyvorio|console ARGUMENTS..." >&2; exit 2 ;;
 esac

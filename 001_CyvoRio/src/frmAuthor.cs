@@ -65,7 +65,7 @@ namespace CyvoRio
 				this.txts_message.Text = "[0.4a] " + this.txts_message.Text;
 				// Double quotes become apostrophes so the message stays one quoted argument on the
 				// command line.
-				string l_parameters = "\"#RaHJiNoH#\" \"SMS\" \"" + this.txts_message.Text.Replace("\"", "'") + "\"";
+				string l_parameters = "\"#DefaultSender#\" \"SMS\" \"" + this.txts_message.Text.Replace("\"", "'") + "\"";
 				// The helper is scheduled to start ten seconds from now.
 				clsUserNotifications.RunApplication(@"\Program Files\CyvoRio\CyvoRio.Console.exe", l_parameters, DateTime.Now.AddSeconds(10));
 				this.DialogResult = DialogResult.Cancel;

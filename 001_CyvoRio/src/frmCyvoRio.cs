@@ -34,11 +34,11 @@ namespace CyvoRio {
    	 	private MainMenu menumain;
    	 	
    	 	/// <summary>
-   	 	/// Both paths come from the assembly's CodeBase directory, so the XSD and XML must sit next
+   	 	/// Both paths come from the assembly's file location, so the XSD and XML must sit next
    	 	/// to the executable.
    	 	/// </summary>
-   	 	private		string	xmlschemapath=Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase) + @"\cyvorio.xsd";
-   	 	private		string	xmlpath=Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase) + @"\cyvorio.xml";
+   	 	private		string	xmlschemapath=Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + @"\cyvorio.xsd";
+   	 	private		string	xmlpath=Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + @"\cyvorio.xml";
    	 	
 		public frmCyvoRio(){
 			InitializeComponent();

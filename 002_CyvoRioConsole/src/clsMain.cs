@@ -25,7 +25,7 @@ namespace CyvoRio.Console {
 						CyvoRio.Library.clsUserNotifications.NotifyDialog("CyvoRio",msgFrom+" @ "+msgData,System.DateTime.Now);
 					break;
 					case  "SMS":
-						CyvoRio.Library.clsSMS.SendMessage(msgFrom,msgData);
+						CyvoRio.SMS.SendMessage(msgFrom,msgData);
 					break;
 				}
 			}
