@@ -3,6 +3,11 @@
 ''' </summary>
 Public Class PhoneTests
 
+    Public Sub New()
+        ' Reading the Program module first points DEVICE_LOG at its file.
+        Directory.CreateDirectory(Folder)
+    End Sub
+
     <Fact>
     Public Sub MakeCallDialsWithTheFlag()
         Phone.MakeCall("5550100")
