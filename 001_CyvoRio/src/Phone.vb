@@ -34,7 +34,6 @@ Public Class Phone
 		Dim pNumber As IntPtr
 		' The returned string is discarded, so PhoneNumber is passed to the call unchanged.
 		PhoneNumber.Insert(PhoneNumber.Length, " ")
-		Dim bytes As Char() = PhoneNumber.ToCharArray()
 
 		' cbSize must hold the structure size before the call, since PhoneMakeCall reads it to
 		' know the layout it was given.
