@@ -186,7 +186,7 @@ namespace CyvoRio {
 			this.dgSchedule.Width=this.Width;
 			// The bottom 50 pixels are left for the info label placed by StyleLabel, which uses
 			// the same 50.
-			this.dgSchedule.Height=this.Height - 50;
+			this.dgSchedule.Height=this.ClientSize.Height - 50;
 			this.dgSchedule.Font=new Font(FontFamily.GenericSerif,6,FontStyle.Regular);
 			this.dgSchedule.RowHeadersVisible=false;
 			
@@ -222,7 +222,7 @@ namespace CyvoRio {
  		}
 
    		private void StyleLabel(){
-			this.lbl_scheduleinfo.Top=this.Height - 50;
+			this.lbl_scheduleinfo.Top=this.ClientSize.Height - 50;
 			this.lbl_scheduleinfo.Left=0;
 			this.lbl_scheduleinfo.Width=this.Width;
 			this.lbl_scheduleinfo.Height=50;

@@ -69,6 +69,7 @@ namespace CyvoRio.Tests {
 			Tap(form, 1);
 			Assert.Equal("Message: second              \nMobile#: 5552                \nDate: 2027-03-01 10:00:00",
 				Field<Label>(form, "lbl_scheduleinfo").Text);
+			Assert.Equal(form.ClientSize.Height, Field<Label>(form, "lbl_scheduleinfo").Bottom);
 		}
 
 		[Fact]
