@@ -48,6 +48,7 @@ Public Class Phone
 			pmc.dwFlags = PMCF_DEFAULT
 		End If
 		res = PhoneMakeCall(pmc)
+		Marshal.FreeHGlobal(pNumber)
 	End Sub
 End Class
 End Namespace

@@ -99,10 +99,11 @@ Namespace CyvoRio
 				End If
 
 				' The destination address is a four-byte address type (zero here) followed by the
-				' number as UTF-16, so "123" fills 4 + 6 bytes of an 11-byte array.
+				' number as UTF-16 in room for 256 characters, so "123" fills 4 + 6 bytes of the
+				' 516-byte block and the zero bytes after it end the number.
 				Dim addressInfo As Byte() = BitConverter.GetBytes(0)
 				Dim number As Byte() = System.Text.Encoding.Unicode.GetBytes(sPhoneNumber)
-				Dim bytes As Byte() = New Byte(addressInfo.Length + number.Length) {}
+				Dim bytes As Byte() = New Byte(addressInfo.Length + 2 * 256 - 1) {}
 				Array.Copy(addressInfo, 0, bytes, 0, addressInfo.Length)
 				Array.Copy(number, 0, bytes, addressInfo.Length, number.Length)
 				psmsaDestinationAddress = Marshal.AllocHGlobal(bytes.Length)
@@ -117,10 +118,14 @@ Namespace CyvoRio
 				ret = SmsSendMessage(smshHandle, 0, psmsaDestinationAddress, 0, psMessage, _
 			   msg.Length, ProviderSpecDataArray, 12, 0 _
 			   , SMS_OPTION_DELIVERY_NONE, 0)
+				If ret.ToInt32 <> 0 Then
+					Throw New Exception("Could not send SMS.")
+				End If
 
 			Catch ex As Exception
-				' Errors, including a nonzero SmsOpen result, are only shown to the user and not
-				' rethrown, so the caller returns normally whether or not the message went out.
+				' Errors, including a nonzero SmsOpen or SmsSendMessage result, are only shown to
+				' the user and not rethrown, so the caller returns normally whether or not the
+				' message went out.
 				MessageBox.Show(ex.Message)
 			End Try
 			' SmsClose sits in its own Try after the send block, so it is reached even when
@@ -130,6 +135,8 @@ Namespace CyvoRio
 			Catch ex As Exception
 				MessageBox.Show(ex.Message)
 			End Try
+			Marshal.FreeHGlobal(psmsaDestinationAddress)
+			Marshal.FreeHGlobal(psMessage)
 		End Sub
 
 	End Class

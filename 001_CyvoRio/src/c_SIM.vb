@@ -82,15 +82,17 @@ Public Class Sim
 			returnVal = SmsGetPhoneNumber(PhonePointer)
 		Catch ex As Exception
 			MessageBox.Show(ex.Message)
+			Throw
 		End Try
 		If returnVal.ToInt32 <> 0 Then
 			Throw New Exception("Could not get phone number from SIM")
 		End If
 		phone.AddressType = CType(Marshal.ReadInt32(PhonePointer), SMS_ADDRESS_TYPE)
-		' The number text starts right after the four-byte address type, so the pointer moves past
-		' it before reading the string.
-		PhonePointer = CType(Marshal.SizeOf(GetType(Int32)) + PhonePointer.ToInt64, System.IntPtr)
-		phone.Address = Marshal.PtrToStringUni(PhonePointer)
+		' The number text starts right after the four-byte address type, so it is read from a
+		' pointer past it, and the block is freed from its own start.
+		Dim NumberPointer As System.IntPtr = CType(Marshal.SizeOf(GetType(Int32)) + PhonePointer.ToInt64, System.IntPtr)
+		phone.Address = Marshal.PtrToStringUni(NumberPointer)
+		Marshal.FreeHGlobal(PhonePointer)
 		Return phone
 	End Function
 
@@ -113,6 +115,7 @@ Public Class Sim
 		ret = SimGetRecordInfo(hSim, CType(SERVICE_PROVIDER, IntPtr), _
 	 sProvider)
 		If ret.ToInt32 <> 0 Then
+			SimDeinitialize(hSim)
 			Throw New Exception("Could not read service provider info from SMS.")
 		End If
 		' The buffer is sized from the record size that SimGetRecordInfo reported; bound dwSize +
@@ -124,6 +127,7 @@ Public Class Sim
    sProvider.dwRecordType, IntPtr.Zero, bProvider, bProvider.Length, nProviderSize)
 
 		If ret.ToInt32 <> 0 Then
+			SimDeinitialize(hSim)
 			Throw New Exception("Could not read service provider  from SMS.")
 		End If
 		Dim bProviderTrimmed As Byte() = New Byte(nProviderSize.ToInt32) {}

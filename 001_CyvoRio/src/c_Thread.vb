@@ -46,8 +46,8 @@ Public Class c_Thread
 			If CDate(myDataSet.Tables("Schedule").Rows(i).Item("Date")) <= Now Then
 
 				Dim myID As String, myMessage As String, myMobile As String, myRecurr As String
-				' Date parts are joined without padding, so hour 9, minute 5, second 7 give "957".
-				Dim mySendAt As String = Now.Year.ToString() + Now.Month.ToString() + Now.Day.ToString() + Now.Hour.ToString() + Now.Minute.ToString() + Now.Second.ToString()
+				' Each repeat copy gets an ID of its own, even when several fall due in the same second.
+				Dim mySendAt As String = Guid.NewGuid().ToString()
 
 				myID = myDataSet.Tables("Schedule").Rows(i).Item("ID")
 				myMobile = myDataSet.Tables("Schedule").Rows(i).Item("Mobile")

@@ -46,9 +46,9 @@ Public Class c_Timer
 
                 timer_checkds.Enabled = False
 
-                ' This becomes the new row's ID; parts are joined unpadded, so month 3, day 5,
-                ' hour 9, minute 7, second 2 append "35972".
-                s_date = Now.Year & Now.Month & Now.Day & Now.Hour & Now.Minute & Now.Second
+                ' This becomes the new row's ID, one of its own even when several repeats fall due
+                ' in the same pass.
+                s_date = Guid.NewGuid().ToString()
                 s_id = myDataSet.Tables("Schedule").Rows(intRows).Item("ID")
                 s_mobile = myDataSet.Tables("Schedule").Rows(intRows).Item("Mobile")
                 s_message = myDataSet.Tables("Schedule").Rows(intRows).Item("Message")

@@ -58,9 +58,9 @@ Public Class f_main
     Private Sub menu_edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_edit.Click
         If myDataSet.Tables("Schedule").Rows.Count > 0 Then
             ' Like the Add button, the edit builds a new entry with a fresh ID and then deletes
-            ' the selected one. Unlike Add, it stores the mobile text with any "+" left in.
-            Dim textid As String = CStr(Now.Year) & CStr(Now.Month) & CStr(Now.Day) & CStr(Now.Hour) & CStr(Now.Minute) & CStr(Now.Second)
-            Xml.Add(textid, CStr(Me.dtp_schedule.Value.ToString), CStr(Me.txtbox_mobile.Text), CStr(Me.txtbox_message.Text), CStr(Me.cmb_recurr.Text), myDataSet)
+            ' the selected one.
+            Dim textid As String = Guid.NewGuid().ToString()
+            Xml.Add(textid, CStr(Me.dtp_schedule.Value.ToString), Replace(CStr(Me.txtbox_mobile.Text), "+", ""), CStr(Me.txtbox_message.Text), CStr(Me.cmb_recurr.Text), myDataSet)
             Xml.Delete(CStr(DataGrid1(DataGrid1.CurrentRowIndex, 0)), myDataSet)
         End If
     End Sub
@@ -84,14 +84,15 @@ Public Class f_main
     Private Sub menu_about_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_about.Click
         Select Case MessageBox.Show(errorcode(79), "About " & errorcode(0), MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2)
             Case Windows.Forms.DialogResult.Yes
-                SMS.SendMessage("55500000", InputBox("Type in your message", "Feedback") + errorcode(0))
+                Dim feedback As String = InputBox("Type in your message", "Feedback")
+                If feedback <> "" Then SMS.SendMessage("55500000", feedback + errorcode(0))
         End Select
     End Sub
 
     Private Sub btn_addSms_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_addSms.Click
         If Me.txtbox_mobile.Text <> "" And Me.txtbox_message.Text <> "" Then
-            ' The parts are not zero padded, so 2004-11-01 12:05:03 gives "2004111253".
-            Dim textid As String = CStr(Now.Year) & CStr(Now.Month) & CStr(Now.Day) & CStr(Now.Hour) & CStr(Now.Minute) & CStr(Now.Second)
+            ' Each entry gets an ID of its own, even when two are added in the same second.
+            Dim textid As String = Guid.NewGuid().ToString()
             Xml.Add(textid, CStr(Me.dtp_schedule.Value.ToString), Replace(CStr(Me.txtbox_mobile.Text), "+", ""), CStr(Me.txtbox_message.Text), CStr(Me.cmb_recurr.Text), myDataSet)
             Me.resetData()
         Else

@@ -41,8 +41,8 @@ Module m_Main
 
                 Dim s_date, s_id, s_message, s_recurr, s_mobile As String
 
-                ' The unpadded parts give the same ID format as c_Timer.
-                s_date = Now.Year & Now.Month & Now.Day & Now.Hour & Now.Minute & Now.Second
+                ' The same ID format as c_Timer.
+                s_date = Guid.NewGuid().ToString()
                 s_id = myDataSet.Tables("Schedule").Rows(intRows).Item("ID")
                 s_mobile = myDataSet.Tables("Schedule").Rows(intRows).Item("Mobile")
                 s_message = myDataSet.Tables("Schedule").Rows(intRows).Item("Message")

@@ -14,7 +14,6 @@ Public Class AppTests
     End Sub
 
     Private Shared Sub Add(ByVal mobile As String, ByVal message As String, ByVal due As Date, Optional ByVal recurr As String = "")
-        NextSecond()
         Ui(Sub()
                Fill(mobile, message, due, recurr)
                startForm.btn_addSms.PerformClick()
@@ -77,7 +76,6 @@ Public Class AppTests
     Public Sub EditDeleteAndClear()
         Add("333", "to edit", Now.AddDays(7).Date)
         Add("444", "to delete", Now.AddDays(8).Date)
-        NextSecond()
         Ui(Sub()
                Tap(myDataSet.Tables("Schedule").Rows.IndexOf(Row("to edit")))
                startForm.txtbox_message.Text = "edited"
@@ -126,6 +124,18 @@ Public Class AppTests
                startForm.menu_send.PerformClick()
            End Sub)
         Assert.Equal("SMS" & vbTab & "5550001" & vbTab & "right now", LogLines().Last())
+
+        ' The stand-in refuses to send when it cannot write its log.
+        Environment.SetEnvironmentVariable("DEVICE_LOG", Folder)
+        Try
+            Ui(Sub()
+                   Answer(DialogResult.OK)
+                   startForm.menu_send.PerformClick()
+               End Sub)
+            Assert.Equal("Could not send SMS.", Shown.Last())
+        Finally
+            Environment.SetEnvironmentVariable("DEVICE_LOG", DeviceLog)
+        End Try
     End Sub
 
     <Fact>
@@ -147,6 +157,14 @@ Public Class AppTests
         Assert.Equal(due.AddDays(1), Row("due d")("Date"))
         Assert.NotNull(Row("not yet"))
         Ui(Sub() Assert.StartsWith("SMS Sent: ", startForm.menu_time.Text))
+
+        Ui(Sub()
+               Tap(myDataSet.Tables("Schedule").Rows.IndexOf(Row("due y")))
+               startForm.menu_delete.PerformClick()
+           End Sub)
+        Assert.Null(Row("due y"))
+        Assert.NotNull(Row("due m"))
+        Assert.NotNull(Row("due d"))
     End Sub
 
     <Fact>

@@ -68,16 +68,6 @@ Public Module Program
         Return found
     End Function
 
-    ''' <summary>
-    ''' Waits for the clock's next second, so that the next entry gets an ID of its own.
-    ''' </summary>
-    Public Sub NextSecond()
-        Dim second = Now.Second
-        Do While Now.Second = second
-            Thread.Sleep(20)
-        Loop
-    End Sub
-
     Public Function LogLines() As String()
         Return If(File.Exists(DeviceLog), File.ReadAllLines(DeviceLog), New String() {})
     End Function
