@@ -37,7 +37,8 @@ namespace CyvoRio
 
 			this.txts_message.Font = new Font("Microsoft Sans Serif", 8.25F, FontStyle.Regular);
 			this.txts_message.Location = new Point(16, 32);
-			this.txts_message.MaxLength = 160;
+			// The "[0.4a] " prefix that Send adds keeps the message within 160 characters.
+			this.txts_message.MaxLength = 153;
 			this.txts_message.Multiline = true;
 			this.txts_message.Size = new Size(208, 224);
 			this.txts_message.Text = "";

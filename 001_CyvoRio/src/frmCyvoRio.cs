@@ -298,8 +298,8 @@ namespace CyvoRio {
 					lbl_scheduleinfo.Text="";
 				}
 			}
-			catch{
-    				throw new Exception();
+			catch(Exception ex){
+    				MessageBox.Show(ex.Message);
 			}
 		}
 		
@@ -314,8 +314,8 @@ namespace CyvoRio {
 					}
 				}
 			}
-			catch{
-    			   			throw new Exception();
+			catch(Exception ex){
+    			   			MessageBox.Show(ex.Message);
 			}
 		}
 		
@@ -325,8 +325,8 @@ namespace CyvoRio {
 					EditSchedule(this.dgSchedule[this.dgSchedule.CurrentCell.RowNumber, 0].ToString());
 				}
 			}
-			catch{
-    			   			throw new Exception();
+			catch(Exception ex){
+    			   			MessageBox.Show(ex.Message);
 			}
 		}
 
@@ -347,8 +347,8 @@ namespace CyvoRio {
 					}
 				}
 			}
-			catch{
-    				throw new Exception();
+			catch(Exception ex){
+    				MessageBox.Show(ex.Message);
 			}
 		}
 		
@@ -358,8 +358,8 @@ namespace CyvoRio {
 					DeleteSchedule(this.dgSchedule[this.dgSchedule.CurrentCell.RowNumber, 0].ToString());
 				}
 			}
-			catch{
-    			   			throw new Exception();
+			catch(Exception ex){
+    			   			MessageBox.Show(ex.Message);
 			}
 		}
 
@@ -383,8 +383,8 @@ namespace CyvoRio {
 					}
 				}
 			}
-			catch{
-    			   			throw new Exception();
+			catch(Exception ex){
+    			   			MessageBox.Show(ex.Message);
 			}
 		}
 
@@ -394,8 +394,8 @@ namespace CyvoRio {
 					AddNotification(this.dgSchedule[this.dgSchedule.CurrentCell.RowNumber, 0].ToString());
 				}
 			}
-			catch{
-    			   			throw new Exception();
+			catch(Exception ex){
+    			   			MessageBox.Show(ex.Message);
 			}
 		}
 		
@@ -419,15 +419,15 @@ namespace CyvoRio {
 					}
 				}
 			}
-			catch{
-    			   			throw new Exception();
+			catch(Exception ex){
+    			   			MessageBox.Show(ex.Message);
 			}
 		}
 
 		private bool DataGridSelected() {
 			try{
-				// Throws if no data source is bound, since the cast to DataView needs one.
-				if (((DataView)dgSchedule.DataSource).Table.Rows.Count>0) {
+				// No row is selected while no data source is bound.
+				if (dgSchedule.DataSource!=null && ((DataView)dgSchedule.DataSource).Table.Rows.Count>0) {
 					// A current cell alone is not enough: the row must also be selected, which
 					// SelectSchedule does on a cell tap.
 					if (this.dgSchedule.IsSelected(this.dgSchedule.CurrentCell.RowNumber)) {
@@ -437,7 +437,7 @@ namespace CyvoRio {
 				return false;
 			}
 			catch{
-    			   			throw new Exception();
+    			   			throw;
 			}
 		}
 		
@@ -451,8 +451,8 @@ namespace CyvoRio {
 					}
 				}
 			}
-			catch {
-    				throw new Exception();
+			catch(Exception ex){
+    				MessageBox.Show(ex.Message);
 			}
 		}
 	}

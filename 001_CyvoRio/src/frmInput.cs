@@ -212,12 +212,13 @@ namespace CyvoRio
 		#region Event handling
 		private void menu_insert_Click (object sender, System.EventArgs e)
 		{
-			// Without a date, mobile and message nothing happens and the form stays open; a date
-			// text Convert cannot parse throws here.
-			if(txts_date.Text.Length!=0 && txts_mobile.Text.Length!=0 && txts_message.Text.Length!=0)
+			// Without a date that parses, a mobile and a message nothing happens and the form
+			// stays open.
+			DateTime date;
+			if(txts_date.Text.Length!=0 && DateTime.TryParse(txts_date.Text, out date) && txts_mobile.Text.Length!=0 && txts_message.Text.Length!=0)
 			{
 				oSchd=new CyvoRio.Library.objSchedule(txts_id.Text,
-					Convert.ToDateTime(txts_date.Text),
+					date,
 					txts_mobile.Text,
 					txts_message.Text,
 					cmbs_recurr.Text,

@@ -135,14 +135,14 @@ namespace CyvoRio {
 			// quoted argument early.
 			shortcutcmd += " \"" + mobilenum.Replace("\"","'") + "\" \"" + messagetype.Replace("\"","'") + "\" \"" + message.Replace("\"","'") + "\"";
 			
+			// Characters invalid in file names become "_" in the shortcut's name only.
+			foreach (char c in System.IO.Path.GetInvalidFileNameChars()) mobilenum = mobilenum.Replace(c, '_');
 			// One shortcut per mobile number: an existing file for the same number is deleted and
 			// replaced.
 			if (System.IO.File.Exists(@"\Windows\Start Menu\Programs\_RS_" + mobilenum + ".lnk")) {
 				System.IO.File.Delete(@"\Windows\Start Menu\Programs\_RS_" + mobilenum + ".lnk");
 			}
 			
-			// The file name is built from the raw mobile text, so characters invalid in file names
-			// make this constructor throw.
 			System.IO.StreamWriter sw = new System.IO.StreamWriter(@"\Windows\Start Menu\Programs\_RS_" + mobilenum + ".lnk");
 			try {
 				sw.Write(shortcutcmd);

@@ -43,7 +43,8 @@ namespace CyvoRio.Tests {
 		public void AddScheduleStoresAFilledForm() {
 			frmCyvoRio form = Open(First);
 			string id = null, date = null, type = null;
-			DialogResult afterEmpty = DialogResult.Abort;
+			DialogResult afterEmpty = DialogResult.Abort, afterBadDate = DialogResult.Abort;
+			Exception badDate = null;
 			Next(input => {
 				id = Field<TextBox>(input, "txts_id").Text;
 				date = Field<TextBox>(input, "txts_date").Text;
@@ -52,6 +53,10 @@ namespace CyvoRio.Tests {
 				afterEmpty = input.DialogResult;
 				Field<TextBox>(input, "txts_mobile").Text = "5553";
 				Field<TextBox>(input, "txts_message").Text = "added";
+				Field<TextBox>(input, "txts_date").Text = "tomorrow";
+				badDate = Record.Exception(() => Click(input, "menu_insert"));
+				afterBadDate = input.DialogResult;
+				Field<TextBox>(input, "txts_date").Text = date;
 				Click(input, "menu_insert");
 			});
 			Click(form, "menu_addschedule");
@@ -59,6 +64,8 @@ namespace CyvoRio.Tests {
 			Assert.InRange(DateTime.Parse(date), DateTime.Now.AddMinutes(9), DateTime.Now.AddMinutes(10));
 			Assert.Equal("SMS", type);
 			Assert.Equal(DialogResult.None, afterEmpty);
+			Assert.Null(badDate);
+			Assert.Equal(DialogResult.None, afterBadDate);
 			Assert.Contains("<MESSAGE>added</MESSAGE>", Xml());
 			Assert.Equal(2, Grid(form).Count);
 		}
@@ -154,6 +161,24 @@ namespace CyvoRio.Tests {
 			Assert.StartsWith("CyvoRio II 0.5 alpha", Shown.Last());
 			Click(form, "menu_quit");
 			Assert.True(form.IsDisposed);
+		}
+
+		[Fact]
+		public void MissingDataDoesNothingAndBrokenDataTellsWhy() {
+			File.Delete(Path.Combine(Folder, "cyvorio.xml"));
+			frmCyvoRio form = new frmCyvoRio();
+			form.Show();
+			Tap(form, 20, 20);
+			foreach (string menu in new[] {"menu_editschedule", "menu_deleteschedule", "menu_addnotification"})
+				Click(form, menu);
+			Assert.Null(Grid(form));
+
+			File.WriteAllText(Path.Combine(Folder, "cyvorio.xml"), "<SCHEDULES><SCHEDULE>");
+			int shown = Shown.Count;
+			Answer(DialogResult.OK);
+			new frmCyvoRio().Dispose();
+			Assert.Equal(shown + 1, Shown.Count);
+			Assert.NotEqual("", Shown.Last());
 		}
 
 		[Fact]

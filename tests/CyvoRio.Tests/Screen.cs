@@ -66,12 +66,16 @@ namespace CyvoRio.Tests {
 		}
 
 		/// <summary>
-		/// A tap on the grid's row, as the mouse gives it.
+		/// A tap on the grid's row, or at a point of the grid, as the mouse gives it.
 		/// </summary>
 		public static void Tap(frmCyvoRio form, int row) {
+			System.Drawing.Rectangle cell = Field<DataGrid>(form, "dgSchedule").GetCellBounds(row, 2);
+			Tap(form, cell.X + 2, cell.Y + 2);
+		}
+
+		public static void Tap(frmCyvoRio form, int x, int y) {
 			DataGrid grid = Field<DataGrid>(form, "dgSchedule");
-			System.Drawing.Rectangle cell = grid.GetCellBounds(row, 2);
-			MouseEventArgs e = new MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0);
+			MouseEventArgs e = new MouseEventArgs(MouseButtons.Left, 1, x, y, 0);
 			foreach (string name in new[] {"OnMouseDown", "OnMouseUp"})
 				typeof(Control).GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(grid, new object[] {e});
 		}
