@@ -15,10 +15,10 @@ install() {
 
 # The C# program with its library and the console, in \Program Files\CyvoRio\.
 install_cyvorio() {
-  dotnet build 002_CyvoRioConsole/src/CyvoRio.Console.csproj
-  dotnet build 001_CyvoRio/CyvoRio.csproj
-  install 002_CyvoRioConsole/src/bin/Debug/net48 "/Program Files/CyvoRio"
-  install 001_CyvoRio/bin/Debug/net48 "/Program Files/CyvoRio"
+  dotnet build CyvoRio.Console/src/CyvoRio.Console.csproj
+  dotnet build CyvoRio/CyvoRio.csproj
+  install CyvoRio.Console/src/bin/Debug/net48 "/Program Files/CyvoRio"
+  install CyvoRio/bin/Debug/net48 "/Program Files/CyvoRio"
   mkdir -p "/Windows/Start Menu/Programs"
 }
 
@@ -28,8 +28,8 @@ case "${1:-}" in
       dotnet test "$project" --blame-hang-timeout 5m
     done ;;
   app)
-    dotnet build 001_CyvoRio/src/App.vbproj
-    install 001_CyvoRio/src/bin/Debug/net48 "/Program Files/App"
+    dotnet build CyvoRio/src/App.vbproj
+    install CyvoRio/src/bin/Debug/net48 "/Program Files/App"
     cd "/Program Files/App" && exec mono App.exe ;;
   cyvorio)
     install_cyvorio
