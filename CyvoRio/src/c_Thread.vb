@@ -47,7 +47,7 @@ Public Class c_Thread
 
 				Dim myID As String, myMessage As String, myMobile As String, myRecurr As String
 				' Each repeat copy gets an ID of its own, even when several fall due in the same second.
-				Dim mySendAt As String = Guid.NewGuid().ToString()
+				Dim myNewID As String = Guid.NewGuid().ToString()
 
 				myID = myDataSet.Tables("Schedule").Rows(i).Item("ID")
 				myMobile = myDataSet.Tables("Schedule").Rows(i).Item("Mobile")
@@ -64,11 +64,11 @@ Public Class c_Thread
 				' than after now; any other code sends only once.
 				Select Case myRecurr.ToLower
 					Case "y"
-						Xml.Add(mySendAt, CDate(myDataSet.Tables("Schedule").Rows(i).Item("Date")).AddYears(1).ToString, myMobile, myMessage, myRecurr, myDataSet)
+						Xml.Add(myNewID, CDate(myDataSet.Tables("Schedule").Rows(i).Item("Date")).AddYears(1).ToString, myMobile, myMessage, myRecurr, myDataSet)
 					Case "m"
-						Xml.Add(mySendAt, CDate(myDataSet.Tables("Schedule").Rows(i).Item("Date")).AddMonths(1).ToString, myMobile, myMessage, myRecurr, myDataSet)
+						Xml.Add(myNewID, CDate(myDataSet.Tables("Schedule").Rows(i).Item("Date")).AddMonths(1).ToString, myMobile, myMessage, myRecurr, myDataSet)
 					Case "d"
-						Xml.Add(mySendAt, CDate(myDataSet.Tables("Schedule").Rows(i).Item("Date")).AddDays(1).ToString, myMobile, myMessage, myRecurr, myDataSet)
+						Xml.Add(myNewID, CDate(myDataSet.Tables("Schedule").Rows(i).Item("Date")).AddDays(1).ToString, myMobile, myMessage, myRecurr, myDataSet)
 					Case Else
 
 				End Select

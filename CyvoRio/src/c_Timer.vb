@@ -42,13 +42,13 @@ Public Class c_Timer
         For intRows = myDataSet.Tables("Schedule").Rows.Count - 1 To 0 Step -1
             If DateTime.Compare(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime.Now) <= 0 Then
 
-                Dim s_date, s_id, s_message, s_recurr, s_mobile As String
+                Dim s_newid, s_id, s_message, s_recurr, s_mobile As String
 
                 timer_checkds.Enabled = False
 
                 ' This becomes the new row's ID, one of its own even when several repeats fall due
                 ' in the same pass.
-                s_date = Guid.NewGuid().ToString()
+                s_newid = Guid.NewGuid().ToString()
                 s_id = myDataSet.Tables("Schedule").Rows(intRows).Item("ID")
                 s_mobile = myDataSet.Tables("Schedule").Rows(intRows).Item("Mobile")
                 s_message = myDataSet.Tables("Schedule").Rows(intRows).Item("Message")
@@ -60,11 +60,11 @@ Public Class c_Timer
                     Case "y"
                         ' The next date is taken from the scheduled Date, not from now, so a late
                         ' send keeps the original time.
-                        Add(s_date, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddYears(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
+                        Add(s_newid, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddYears(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
                     Case "m"
-                        Add(s_date, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddMonths(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
+                        Add(s_newid, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddMonths(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
                     Case "d"
-                        Add(s_date, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddDays(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
+                        Add(s_newid, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddDays(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
                     Case Else
                 End Select
                 ' Delete comes after Add because Add reads row intRows, and appending does not

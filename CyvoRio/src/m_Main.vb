@@ -39,10 +39,10 @@ Module m_Main
         For intRows = myDataSet.Tables("Schedule").Rows.Count - 1 To 0 Step -1
             If DateTime.Compare(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime.Now) <= 0 Then
 
-                Dim s_date, s_id, s_message, s_recurr, s_mobile As String
+                Dim s_newid, s_id, s_message, s_recurr, s_mobile As String
 
                 ' The same ID format as c_Timer.
-                s_date = Guid.NewGuid().ToString()
+                s_newid = Guid.NewGuid().ToString()
                 s_id = myDataSet.Tables("Schedule").Rows(intRows).Item("ID")
                 s_mobile = myDataSet.Tables("Schedule").Rows(intRows).Item("Mobile")
                 s_message = myDataSet.Tables("Schedule").Rows(intRows).Item("Message")
@@ -55,11 +55,11 @@ Module m_Main
 
                 Select Case s_recurr.ToLower
                     Case "y"
-                        Add(s_date, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddYears(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
+                        Add(s_newid, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddYears(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
                     Case "m"
-                        Add(s_date, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddMonths(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
+                        Add(s_newid, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddMonths(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
                     Case "d"
-                        Add(s_date, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddDays(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
+                        Add(s_newid, CType(myDataSet.Tables("Schedule").Rows(intRows).Item("Date"), DateTime).AddDays(1).ToString, s_mobile, s_message, s_recurr, myDataSet)
                     Case Else
                 End Select
                 Delete(s_id, myDataSet)
