@@ -29,7 +29,6 @@ Public Class Phone
 
 
 	Public Shared Sub MakeCall(ByVal PhoneNumber As String, ByVal PromptBeforeCall As Boolean)
-		Dim res As IntPtr
 		Dim pmc As New PhoneMakeCallInfo
 		Dim pNumber As IntPtr
 		' The returned string is discarded, so PhoneNumber is passed to the call unchanged.
@@ -47,7 +46,7 @@ Public Class Phone
 		Else
 			pmc.dwFlags = PMCF_DEFAULT
 		End If
-		res = PhoneMakeCall(pmc)
+		PhoneMakeCall(pmc)
 		Marshal.FreeHGlobal(pNumber)
 	End Sub
 End Class

@@ -89,7 +89,6 @@ Namespace CyvoRio
 			Dim ret As IntPtr
 			' Bound 12 gives 13 zero bytes, and the call declares 12 of them as provider data.
 			Dim pbProviderSpecificData As Byte() = New Byte(12) {}
-			Dim ProviderSpecDataArray As Byte() = pbProviderSpecificData
 
 			Try
 				ret = SmsOpen(SMS_MSGTYPE_TEXT, SMS_MODE_SEND, _
@@ -116,7 +115,7 @@ Namespace CyvoRio
 				Marshal.Copy(msg, 0, psMessage, msg.Length)
 
 				ret = SmsSendMessage(smshHandle, 0, psmsaDestinationAddress, 0, psMessage, _
-			   msg.Length, ProviderSpecDataArray, 12, 0 _
+			   msg.Length, pbProviderSpecificData, 12, SMS_DATA_ENCODING.SMSDE_OPTIMAL _
 			   , SMS_OPTION_DELIVERY_NONE, 0)
 				If ret.ToInt32 <> 0 Then
 					Throw New Exception("Could not send SMS.")

@@ -75,8 +75,7 @@ Public Class Sim
 	Public Shared Function GetPhoneNumber() As PhoneAddress
 		Dim phone As PhoneAddress
 		Dim PhoneNumberByteArr As Byte() = New Byte(512) {}
-		Dim PhoneNumber As Byte() = PhoneNumberByteArr
-		Dim PhonePointer As System.IntPtr = Marshal.AllocHGlobal(PhoneNumber.Length)
+		Dim PhonePointer As System.IntPtr = Marshal.AllocHGlobal(PhoneNumberByteArr.Length)
 		Dim returnVal As System.IntPtr = IntPtr.Zero
 		Try
 			returnVal = SmsGetPhoneNumber(PhonePointer)
@@ -102,13 +101,10 @@ Public Class Sim
 	Public Shared Function GetServiceProvider() As String
 		Dim hSim As IntPtr = IntPtr.Zero
 		Dim ret As IntPtr = SimInitialize(IntPtr.Zero, Nothing, IntPtr.Zero, hSim)
-		Dim x2 As Long
 		If ret.ToInt32 <> 0 Then
 			Throw New Exception("Could not initialize SMS.")
 		End If
 		Dim sProvider As SimRecord
-		sProvider.cbSize = Marshal.AllocHGlobal(Marshal.SizeOf(x2))
-
 		' cbSize is set to the structure size so that SimGetRecordInfo accepts the structure.
 		sProvider.cbSize = CType(Marshal.SizeOf(sProvider), IntPtr)
 
