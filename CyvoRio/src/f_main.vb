@@ -18,7 +18,7 @@ Public Class f_main
         DataGrid1.Left = 0
         ' The grid fills the rest of the window below the input area, which ends at y = 115.
         DataGrid1.Height = Me.Height - 115
-        DataGrid1.Width = Me.Width - 0
+        DataGrid1.Width = Me.Width
 
         DataGrid1.DataSource = myDataSet.Tables("Schedule")
 
@@ -60,7 +60,7 @@ Public Class f_main
             ' Like the Add button, the edit builds a new entry with a fresh ID and then deletes
             ' the selected one.
             Dim textid As String = Guid.NewGuid().ToString()
-            Xml.Add(textid, CStr(Me.dtp_schedule.Value.ToString), Replace(CStr(Me.txtbox_mobile.Text), "+", ""), CStr(Me.txtbox_message.Text), CStr(Me.cmb_recurr.Text), myDataSet)
+            Xml.Add(textid, Me.dtp_schedule.Value.ToString, Replace(Me.txtbox_mobile.Text, "+", ""), Me.txtbox_message.Text, Me.cmb_recurr.Text, myDataSet)
             Xml.Delete(CStr(DataGrid1(DataGrid1.CurrentRowIndex, 0)), myDataSet)
         End If
     End Sub
@@ -93,7 +93,7 @@ Public Class f_main
         If Me.txtbox_mobile.Text <> "" And Me.txtbox_message.Text <> "" Then
             ' Each entry gets an ID of its own, even when two are added in the same second.
             Dim textid As String = Guid.NewGuid().ToString()
-            Xml.Add(textid, CStr(Me.dtp_schedule.Value.ToString), Replace(CStr(Me.txtbox_mobile.Text), "+", ""), CStr(Me.txtbox_message.Text), CStr(Me.cmb_recurr.Text), myDataSet)
+            Xml.Add(textid, Me.dtp_schedule.Value.ToString, Replace(Me.txtbox_mobile.Text, "+", ""), Me.txtbox_message.Text, Me.cmb_recurr.Text, myDataSet)
             Me.resetData()
         Else
             MessageBox.Show(errorcode(2), "Error", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)

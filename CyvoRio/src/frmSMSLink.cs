@@ -149,7 +149,7 @@ namespace CyvoRio {
 			}
 			finally {
 				if (sw != null)
-					((IDisposable)sw).Dispose();
+					sw.Dispose();
 			}
 
 		}
